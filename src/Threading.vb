@@ -66,7 +66,7 @@ Public Class Threading
         Return Threads.Count = 0
     End Function
 
-    Public Sub Progress(ByVal tInfo As ThreadInfo, ByVal dblPercent As Double, ByVal strMessage As String, ByVal obj As Object)
+    Public Sub Progress(ByVal tInfo As ThreadInfo, ByVal dblPercent As Double, ByVal strMessage As String, Optional ByVal obj As Object = Nothing)
         OnThreadProgress(New ThreadProgressEventArgs(tInfo, dblPercent, strMessage, obj))
     End Sub
 

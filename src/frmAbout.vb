@@ -7,9 +7,9 @@ Public Class frmAbout
     End Sub
     Private Sub lblLicenceLink_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblLicenceLink.LinkClicked
 
-        ' Process.Start on an address opens it with the shell's default handler, normally the web
+        ' OpenLink opens the address with the shell's default handler, normally the web
         ' browser.
-        System.Diagnostics.Process.Start("http://www.zendador.example/art5_licence.txt")
+        OpenLink("http://www.zendador.example/art5_licence.txt")
 
     End Sub
 
@@ -18,6 +18,6 @@ Public Class frmAbout
     End Sub
 
     Private Sub lblLinkZendaDor_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblLinkZendaDor.LinkClicked
-        System.Diagnostics.Process.Start("http://www.zendador.example")
+        OpenLink("http://www.zendador.example")
     End Sub
 End Class

@@ -310,7 +310,7 @@ Public Class frmMain
                                 ' written as [table].[field], and the name is used as both the
                                 ' search's name and its expression name.
                                 Case "SEARCH"
-                                    If strRow.Count > 4 Then
+                                    If strRow.Count > 5 Then
                                         'base expression
                                         Dim strExpDBTable As String = strRow(2)
                                         Dim strExpDBfield As String = strRow(3)
@@ -362,7 +362,7 @@ Public Class frmMain
                                         '--------------------------------------------------------------------------------------------------------------------------------------
                                         'favourite
                                         objSearchItem.Favourite = False
-                                        If strRow.Count > 5 Then
+                                        If strRow.Count > 6 Then
                                             If strRow(6) = "1" Then
                                                 objSearchItem.Favourite = True
                                             End If
@@ -370,7 +370,7 @@ Public Class frmMain
                                         '--------------------------------------------------------------------------------------------------------------------------------------
                                         'user generated
                                         objSearchItem.UserGenerated = False
-                                        If strRow.Count > 6 Then
+                                        If strRow.Count > 7 Then
                                             If strRow(7) = "1" Then
                                                 objSearchItem.UserGenerated = True
                                             End If
