@@ -62,12 +62,11 @@ Namespace SQL
         Public Function ToSQL(ByVal objSchema As Schema) As String
 
             Dim lstColumns As New List(Of String)
-            Dim lstReferences As New List(Of String)
 
             For Each objExpression As SQLExpression In Output
                 lstColumns.Add(objExpression.ToSQL(objSchema))
-                lstReferences.Add(lstColumns(lstColumns.Count - 1))
             Next
+            Dim lstReferences As New List(Of String)(lstColumns)
             For Each objCriteria As SQLCriteria In AllCriteria(Criteria)
                 lstReferences.Add(objCriteria.ExpressionA.ToSQL(objSchema))
             Next
