@@ -147,8 +147,9 @@ Public Class frmMessage
     End Function
 
     ''' <summary>
-    ''' Escape triggers btn2 through CancelButton and reports Button2. Hide ends the modal loop
-    ''' without disposing, so Result and Checked stay readable.
+    ''' Escape triggers btn2 through CancelButton and reports Button2. Close ends the modal loop and
+    ''' re-enables the forms it disabled; a modal form is not disposed by it, so Result and Checked
+    ''' stay readable.
     ''' </summary>
     Private Sub btn_Click(sender As Object, e As EventArgs) Handles btn3.Click, btn2.Click, btn1.Click
         Select Case CType(sender, Button).Name
@@ -156,7 +157,7 @@ Public Class frmMessage
             Case btn2.Name : _result = enumButton.Button2
             Case btn3.Name : _result = enumButton.Button3
         End Select
-        Me.Hide()
+        Me.Close()
     End Sub
 
 
@@ -169,10 +170,11 @@ Public Class frmMessage
         ' Width is clamped to at most 500 pixels. At designer sizes W2 is 3*150 + 5*495 = 2925, so
         ' the cap of 500 applies there.
         Me.Width = Math.Min(Math.Max(W2, W), W3)
-        ' This runs after the width is set because Panel2's width follows the form. A MaximumSize
+        ' This runs after the width is set because Panel2's width follows the form; its Size holds
+        ' that width before the dialog is shown, where Mono's Width is still 0. A MaximumSize
         ' height of 0 leaves height unlimited, so the AutoSize label wraps to this width and grows
         ' taller.
-        lbl.MaximumSize = New System.Drawing.Size(splitMain.Panel2.Width - 2 * lbl.Location.X, 0)
+        lbl.MaximumSize = New System.Drawing.Size(splitMain.Panel2.Size.Width - 2 * lbl.Location.X, 0)
         ' pnlCheck is visible only when CheckText is non-empty, so its height is counted only
         ' then.
         If CheckText = "" Then

@@ -82,14 +82,19 @@ Public Class MainWindowTests
         Dim bad As New SearchItem("Bad", "Bad", New SQL.Search.SQLExpression("Bad", "[freq].[nosuchfield]", SQL.Search.typExpression.typString))
         frm.treeSearch.Nodes.Add(bad.ToNode)
         Dim strMessage As String = Nothing
+        Dim intWidth, intPanelWidth As Integer
         WhenShown(Of frmMessage)(Sub(m)
                                      strMessage = m.Message
+                                     intWidth = m.lbl.Width
+                                     intPanelWidth = m.splitMain.Panel2.Width
                                      m.btn1.PerformClick()
                                  End Sub)
         Dim intOpened As Integer = OpenedCount()
 
         Assert.AreEqual("An error occurred performing search which resulted in the search being cancelled.", RunSearch(frm, ds23, "Bad"))
         StringAssert.Contains("The following SQL statement was generated: SELECT DISTINCT [freq].[nosuchfield] FROM [freq]", strMessage)
+        Assert.That(intWidth, [Is].InRange(1, intPanelWidth))
+        Assert.IsTrue(frm.Enabled)
         StringAssert.StartsWith("mailto:support@zendador.example?subject=ZendaDor%20Support%20Request&body=", Opened(intOpened))
         Assert.AreEqual({"Region", "1", "2", "3"}, Texts(ds23))
         Assert.AreEqual("Region", DirectCast(ds23.Tag, SearchResult).Search.Output(0).Name)
@@ -158,12 +163,17 @@ Public Class MainWindowTests
         RunSearch(frm, ds23, "Footnote")
         frm.treeOutput.SelectedNode = FindNode(ds23.Nodes, "5.53")
         Dim strTitle As String = Nothing
+        Dim intWidth, intPanelWidth As Integer
         WhenShown(Of frmMessage)(Sub(m)
                                      strTitle = m.Title
+                                     intWidth = m.lbl.Width
+                                     intPanelWidth = m.splitMain.Panel2.Width
                                      m.btn1.PerformClick()
                                  End Sub)
         frm.toolSummary.PerformClick()
         Assert.AreEqual("No Output Generated", strTitle)
+        Assert.That(intWidth, [Is].InRange(1, intPanelWidth))
+        Assert.IsTrue(frm.Enabled)
         Assert.AreEqual(intOpened + 1, OpenedCount())
     End Sub
 
