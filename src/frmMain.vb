@@ -1981,6 +1981,8 @@ Public Class frmMain
     End Sub
 
     Private Sub frmMain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        ' Mono still raises Shown on a form closed from Load, when the start was cancelled.
+        If blnCancel Then Exit Sub
         ' Settings are applied once the form has been shown, and the About dialog then opens
         ' modally on every start.
         APP_SETTINGS.LoadFormSettings(Me, Me.Name)

@@ -175,6 +175,8 @@ Public Class frmMessage
         ' height of 0 leaves height unlimited, so the AutoSize label wraps to this width and grows
         ' taller.
         lbl.MaximumSize = New System.Drawing.Size(splitMain.Panel2.Size.Width - 2 * lbl.Location.X, 0)
+        ' Mono's AutoSize label keeps the height of its unwrapped lines; its wrapped size is its minimum.
+        lbl.MinimumSize = lbl.GetPreferredSize(lbl.MaximumSize)
         ' pnlCheck is visible only when CheckText is non-empty, so its height is counted only
         ' then.
         If CheckText = "" Then

@@ -163,16 +163,19 @@ Public Class MainWindowTests
         RunSearch(frm, ds23, "Footnote")
         frm.treeOutput.SelectedNode = FindNode(ds23.Nodes, "5.53")
         Dim strTitle As String = Nothing
-        Dim intWidth, intPanelWidth As Integer
+        Dim intWidth, intPanelWidth, intHeight, intTextHeight As Integer
         WhenShown(Of frmMessage)(Sub(m)
                                      strTitle = m.Title
                                      intWidth = m.lbl.Width
                                      intPanelWidth = m.splitMain.Panel2.Width
+                                     intHeight = m.lbl.Height
+                                     intTextHeight = TextRenderer.MeasureText(m.lbl.Text, m.lbl.Font, New Size(intWidth, 0), TextFormatFlags.WordBreak).Height
                                      m.btn1.PerformClick()
                                  End Sub)
         frm.toolSummary.PerformClick()
         Assert.AreEqual("No Output Generated", strTitle)
         Assert.That(intWidth, [Is].InRange(1, intPanelWidth))
+        Assert.That(intHeight, [Is].AtLeast(intTextHeight))
         Assert.IsTrue(frm.Enabled)
         Assert.AreEqual(intOpened + 1, OpenedCount())
     End Sub

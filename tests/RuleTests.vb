@@ -205,4 +205,24 @@ Public Class RuleTests
         Assert.IsFalse(objPlain.Favourite)
     End Sub
 
+    <Test>
+    Public Sub UnreadableSettingsEndTheStartAndKeepTheFile()
+        Dim bytOld As Byte() = If(File.Exists(CONFIG_APPSETTINGS.FullName), File.ReadAllBytes(CONFIG_APPSETTINGS.FullName), Nothing)
+        File.WriteAllText(CONFIG_APPSETTINGS.FullName, "garbage")
+        Dim strMessage As String = Nothing
+        WhenShown(Of frmMessage)(Sub(m)
+                                     strMessage = m.Title & ": " & m.Message
+                                     m.btn1.PerformClick()
+                                 End Sub)
+        Try
+            Dim frm As New frmMain
+            frm.Show()
+            Pump(Function() frm.IsDisposed)
+            StringAssert.StartsWith("Error Occurred: The program could not prepare its files and will close: ", strMessage)
+            Assert.AreEqual("garbage", File.ReadAllText(CONFIG_APPSETTINGS.FullName))
+        Finally
+            If bytOld Is Nothing Then CONFIG_APPSETTINGS.Delete() Else File.WriteAllBytes(CONFIG_APPSETTINGS.FullName, bytOld)
+        End Try
+    End Sub
+
 End Class
