@@ -86,7 +86,7 @@ Public Class Settings
     Public Sub Load(ByVal strFileName As String)
         If IO.File.Exists(strFileName) Then
             Dim fs As New System.IO.FileStream(strFileName, IO.FileMode.Open)
-            Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter With {.Binder = New SettingsBinder}
 
             Try
                 Dim obj As Object = bf.Deserialize(fs)
@@ -190,6 +190,22 @@ Public Class Settings
             End If
         Next
     End Sub
+
+    ''' <summary>
+    ''' Lets Load read only the types that the program writes into the settings file: the
+    ''' dictionary itself and the window states, positions and sizes in it.
+    ''' </summary>
+    Private Class SettingsBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            For Each typ As Type In {GetType(Dictionary(Of String, Object)), GetType(KeyValuePair(Of String, Object)), EqualityComparer(Of String).Default.GetType,
+                                     GetType(FormWindowState), GetType(Drawing.Point), GetType(Drawing.Size)}
+                If typ.FullName = typeName Then Return typ
+            Next
+            Throw New System.Runtime.Serialization.SerializationException("The settings file holds a type that is not a setting: " & typeName)
+        End Function
+    End Class
 
     Private Function Exists(ByVal key As String) As Boolean
         If Data.ContainsKey(key) Then

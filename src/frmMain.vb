@@ -171,7 +171,7 @@ Public Class frmMain
             Dim colTitleString As String = ""
             If node.Parent IsNot Nothing Then
                 Dim parentSR As SearchResult = DirectCast(node.Parent.Tag, SearchResult)
-                colTitleString = New LabelItem(parentSR.Search).ToString
+                colTitleString = QuoteField(New LabelItem(parentSR.Search).ToString, delimiter)
             End If
 
 
@@ -219,7 +219,7 @@ Public Class frmMain
                 ' The loop runs once per depth level, so the starting node's own text is never
                 ' included. Example: leaf B under A under the start node gives "A<delimiter>B".
                 For i1 As Integer = 0 To indent - 1
-                    rowString.Add(curNode.Text)
+                    rowString.Add(QuoteField(curNode.Text, delimiter))
                     curNode = curNode.Parent
                 Next
                 rowString.Reverse()
@@ -237,6 +237,15 @@ Public Class frmMain
         Next
 
     End Sub
+
+    ''' <summary>
+    ''' In CSV, a field that holds a comma, a quote or a line break is put in quotes, its quotes
+    ''' doubled. With any other delimiter the field stays as it is.
+    ''' </summary>
+    Private Shared Function QuoteField(ByVal strField As String, ByVal delimiter As String) As String
+        If delimiter <> "," OrElse strField.IndexOfAny({","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return strField
+        Return """" & strField.Replace("""", """""") & """"
+    End Function
 
     ''' <summary>
     ''' Reads a search-tree definition of comma-separated lines. Lines must end in CR LF, because
@@ -745,8 +754,9 @@ Public Class frmMain
         'perform range merge customization
         If lstRangeIndexes.Count > 0 Then
             ' The merge runs on the band-split rows, so a search with both kinds bands first and
-            ' then merges ranges.
-            lstOutputTemp = CloneOutputItemList(lstOutput)
+            ' then merges ranges. Without a band column it runs on the rows with the extra range
+            ' columns removed.
+            If lstBandIndexes.Count > 0 Then lstOutputTemp = CloneOutputItemList(lstOutput)
             lstOutput.Clear()
             lstOutput.AddRange(TransformOutputFreqMerged(lstRangeIndexes(0), lstOutputTemp))
         End If
@@ -1937,7 +1947,7 @@ Public Class frmMain
                         lst.Add(objNote.ToHTML)
                     Next
                     strReturn &= " " & String.Join(" ", lst.ToArray)
-                    strReturn &= "</p></tr></td>"
+                    strReturn &= "</p></td></tr>"
                 End If
                 '-----------------------------------------------------------------------------------
                 strReturn &= "</table>"

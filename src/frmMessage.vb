@@ -27,7 +27,7 @@ Public Class frmMessage
         Button3
     End Enum
     ''' <summary>
-    ''' Closing without a button leaves this unchanged, which is None on the first show.
+    ''' Closing without a button leaves this at None, which each ShowDialog starts from.
     ''' </summary>
     Private _result As enumButton = enumButton.None
 
@@ -125,7 +125,8 @@ Public Class frmMessage
         Button3 = btn3
         CheckText = strCheckBox
         Checked = blnChecked
-        ' typWarning and typCustom match no case, so Image keeps whatever it held before.
+        _result = enumButton.None
+        ' typCustom matches no case, so Image keeps whatever it held before.
         Select Case typ
             'The message box contains a symbol consisting of white X in a circle with a red background.
             Case enumMessage.typError : Me.Image = SystemIcons.Error.ToBitmap
@@ -136,6 +137,8 @@ Public Class frmMessage
             'The message box contains a symbol consisting of a question mark in a circle.
             'The question mark message icon is no longer recommended because it does not clearly represent a specific type of message and because the phrasing of a message as a question could apply to any message type. In addition, users can confuse the question mark symbol with a Help information symbol. Therefore, do not use this question mark message symbol in your message boxes. The system continues to support its inclusion only for backward compatibility.
             Case enumMessage.typQuestion : Me.Image = SystemIcons.Question.ToBitmap
+            'The message box contains a symbol consisting of an exclamation point in a triangle with a yellow background.
+            Case enumMessage.typWarning : Me.Image = SystemIcons.Warning.ToBitmap
             'No picture
             Case enumMessage.typNone : Me.Image = Nothing
         End Select
@@ -166,7 +169,10 @@ Public Class frmMessage
         Dim A = 5
         Dim W2 = W1 + A * btn1.Location.X
         Dim W3 = 500
-        Dim W = CSng(lbl.CreateGraphics.MeasureString(lbl.Text, lbl.Font).Width)
+        Dim W As Single
+        Using g As Graphics = lbl.CreateGraphics
+            W = g.MeasureString(lbl.Text, lbl.Font).Width
+        End Using
         ' Width is clamped to at most 500 pixels. At designer sizes W2 is 3*150 + 5*495 = 2925, so
         ' the cap of 500 applies there.
         Me.Width = Math.Min(Math.Max(W2, W), W3)

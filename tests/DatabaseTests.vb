@@ -33,7 +33,9 @@ Public Class DatabaseTests
     Public Sub TestOpensOnlyAnExistingFile()
         Assert.IsTrue(db23.Test())
         Dim strMissing As String = Path.Combine(strTemp, "missing.mdb")
-        Assert.IsFalse(New AccessDatabase(strMissing).Test())
+        Dim strError As String = ""
+        Assert.IsFalse(New AccessDatabase(strMissing).Test(strError))
+        Assert.AreNotEqual("", strError)
         Assert.IsFalse(File.Exists(strMissing))
     End Sub
 
@@ -122,6 +124,8 @@ Public Class DatabaseTests
         Assert.AreEqual("SNS23_0", db23.SNSType(strError))
         dbCopy.PerformNonQuery("ALTER TABLE srs_ooak DROP COLUMN version_no_sub")
         Assert.AreEqual("SNS23", dbCopy.SNSType(strError))
+        dbCopy.PerformNonQuery("DELETE FROM srs_ooak")
+        Assert.AreEqual("", dbCopy.SNSType(strError))
         dbCopy.PerformNonQuery("DROP TABLE srs_ooak")
         Assert.AreEqual("", dbCopy.SNSType(strError))
         Assert.AreEqual("", strError)
@@ -149,6 +153,11 @@ Public Class DatabaseTests
         Assert.IsTrue(dict.ContainsKey("b"))
         Assert.IsNull(dict("b"))
         Assert.IsNull(New AccessDatabase.LookupTable("pairs", dbCopy).LookupFromKey(Of Integer)("a", 1)("b"))
+        ' A null in the looked-up column matches nothing.
+        dbCopy.PerformNonQuery("INSERT INTO pairs VALUES (NULL, 'x')")
+        Dim lkpPairs As New AccessDatabase.LookupTable("pairs", dbCopy)
+        Assert.AreEqual(1, lkpPairs.Lookup(Of Integer)("a", 1).Count)
+        Assert.AreEqual("x", lkpPairs.LookupFromKey(Of String)("b", "x")("b"))
     End Sub
 
     <Test>

@@ -65,6 +65,16 @@ Public Class MainWindowTests
         Dim vhf As TreeNode = FindNode(ds19.Nodes, "VHF")
         RunSearch(frm, vhf, "Frequency Range (MHz)")
         Assert.AreEqual({"Frequency Range (MHz)", "29.7 - 30.005", "30.005 - 30.01"}, Texts(vhf))
+
+        ' A second merged-range column, with no band column, repeats the first.
+        Dim objTwo As New SearchItem("Two Merged", "Two Merged", New SQL.Search.SQLExpression("Merged", "[freq].[freq_min]", SQL.Search.typExpression.typCUSTOMFREQRANGEMERGE))
+        objTwo.Data.Output.Add(New SQL.Search.SQLExpression("Merged", "[freq].[freq_min]", SQL.Search.typExpression.typCUSTOMFREQRANGEMERGE))
+        Dim nodeTwo As TreeNode = frm.treeSearch.Nodes.Add("Two Merged")
+        nodeTwo.Tag = objTwo
+        Dim ds15 As TreeNode = frm.treeOutput.Nodes(1)
+        RunSearch(frm, ds15, "Two Merged")
+        nodeTwo.Remove()
+        Assert.AreEqual({"Merged | Merged", "28 - 30.01 | 28 - 30.01", "430 - 440 | 430 - 440"}, Texts(ds15))
     End Sub
 
     <Test>
@@ -141,6 +151,14 @@ Public Class MainWindowTests
         Dim strCSV As String = Opened(intOpened + 1)
         Assert.AreEqual(".csv", Path.GetExtension(strCSV))
         StringAssert.StartsWith("Region,Frequency Band" & vbCrLf & "1,HF" & vbCrLf, File.ReadAllText(strCSV))
+    End Sub
+
+    <Test, SetCulture("de-DE")>
+    Public Sub CsvExportKeepsADecimalCommaInItsField()
+        RunSearch(frm, ds23, "Frequency Start (MHz)")
+        Dim intOpened As Integer = OpenedCount()
+        frm.mnuExportCSV.PerformClick()
+        Assert.AreEqual(String.Join(vbCrLf, "Frequency Start (MHz)", "28", """29,7""", """30,005""", "430", "432", "438"), File.ReadAllText(Opened(intOpened)))
     End Sub
 
     <Test>

@@ -4,7 +4,7 @@ Imports typ = Article_5_Browser.SQL.Search.typExpression
 Imports typOp = Article_5_Browser.SQL.Search.SQLCriteria.typCompOperator
 
 ''' <summary>
-''' The rules the jobs rest on, outside the window: search SQL (run on WRC23), frequencies, settings, search-tree file.
+''' The rules the jobs rest on, outside the window: search SQL (run on WRC23), frequencies, settings, search-tree file, message dialog.
 ''' </summary>
 <TestFixture>
 Public Class RuleTests
@@ -187,7 +187,8 @@ Public Class RuleTests
     <Test>
     Public Sub BadTypeCodeShowsTheErrorAndKeepsEarlierItems()
         Dim strFile As String = Path.GetTempFileName
-        File.WriteAllText(strFile, String.Join(vbCrLf, {"; test", "FOLDER,1,Mine", "SEARCH,1,notes,notename,130,Plain", "SEARCH,1,freq,freqid,128,Bad", "SEARCH,1,freq,freqid,3,After"}))
+        File.WriteAllText(strFile, String.Join(vbCrLf, {"; test", "FOLDER,1,Mine", "SEARCH,1,notes,notename,130,Plain", "SEARCH,1,notes,notename,130,Fav,1",
+                                                        "SEARCH,1,freq,freqid,128,Bad", "SEARCH,1,freq,freqid,3,After"}))
         Dim strMessage As String = Nothing
         WhenShown(Of frmMessage)(Sub(m)
                                      strMessage = m.Message
@@ -200,9 +201,9 @@ Public Class RuleTests
         File.Delete(strFile)
         Assert.AreEqual("The following error occurred importing search tree data from file: Data type is not supported", strMessage)
         Assert.AreEqual(1, objTree.Children.Count)
-        Dim objPlain As SearchItem = objTree.Children(0).Children.Cast(Of SearchItem).Single
-        Assert.AreEqual("Plain", objPlain.Name)
-        Assert.IsFalse(objPlain.Favourite)
+        Dim lstItems As List(Of SearchItem) = objTree.Children(0).Children.Cast(Of SearchItem).ToList
+        Assert.AreEqual({"Plain", "Fav"}, lstItems.Select(Function(s) s.Name).ToArray)
+        Assert.AreEqual({False, True}, lstItems.Select(Function(s) s.Favourite).ToArray)
     End Sub
 
     <Test>
@@ -223,6 +224,29 @@ Public Class RuleTests
         Finally
             If bytOld Is Nothing Then CONFIG_APPSETTINGS.Delete() Else File.WriteAllBytes(CONFIG_APPSETTINGS.FullName, bytOld)
         End Try
+    End Sub
+
+    <Test>
+    Public Sub SettingsLoadOnlyTheTypesTheProgramWrites()
+        Dim strFile As String = Path.GetTempFileName
+        Dim objSettings As New Settings
+        objSettings.SaveSetting("other", New Version(1, 0))
+        objSettings.Save(strFile)
+        Dim objLoaded As New Settings
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Sub() objLoaded.Load(strFile))
+        Assert.AreEqual(0, objLoaded.Data.Count)
+        File.Delete(strFile)
+    End Sub
+
+    <Test>
+    Public Sub AReusedMessageStartsWithNoAnswerAndShowsTheWarningIcon()
+        Using frm As New frmMessage
+            WhenShown(Of frmMessage)(Sub(m) m.btn1.PerformClick())
+            Assert.AreEqual(frmMessage.enumButton.Button1, frm.ShowDialog(Nothing, "First", frmMessage.enumMessage.typNone, "Answered", "OK"))
+            WhenShown(Of frmMessage)(Sub(m) m.Close())
+            Assert.AreEqual(frmMessage.enumButton.None, frm.ShowDialog(Nothing, "Second", frmMessage.enumMessage.typWarning, "Closed", "OK"))
+            Assert.IsNotNull(frm.Image)
+        End Using
     End Sub
 
 End Class

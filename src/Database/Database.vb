@@ -42,7 +42,7 @@ Namespace Database
 
     ''' <summary>Tries to open a connection to the Access database to test whether the connection properties supplied can work.</summary>
     ''' <returns>Whether the connection can be opened or not.</returns>
-    Public Function Test(Optional strError As String = "") As Boolean
+    Public Function Test(Optional ByRef strError As String = "") As Boolean
         ' True unless opening throws; the Using block disposes the test connection either way.
         Test = True
         Using ODC As New OleDb.OleDbConnection
@@ -358,8 +358,8 @@ Namespace Database
         Public Function Lookup(Of T)(colName As String, val As T) As List(Of Dictionary(Of String, Object))
             Lookup = New List(Of Dictionary(Of String, Object))
             For Each DR As System.Data.DataRow In DT.Rows
-                ' T must be the column's stored type; Field(Of T) throws on a mismatch.
-                If DR.Field(Of T)(colName).Equals(val) = True Then
+                ' T must be the column's stored type; Field(Of T) throws on a mismatch. A null never matches.
+                If Not DR.IsNull(colName) AndAlso DR.Field(Of T)(colName).Equals(val) = True Then
                     Dim tmpDictionary As New Dictionary(Of String, Object)
                     For i = 0 To DT.Columns.Count - 1
                         If IsDBNull(DR.Item(i)) Then
@@ -380,7 +380,7 @@ Namespace Database
             ' When no row matches, an empty dictionary is returned, not Nothing as in Lookup().
             LookupFromKey = New Dictionary(Of String, Object)
             For Each DR As System.Data.DataRow In DT.Rows
-                If DR.Field(Of T)(colName).Equals(val) = True Then
+                If Not DR.IsNull(colName) AndAlso DR.Field(Of T)(colName).Equals(val) = True Then
                     For i = 0 To DT.Columns.Count - 1
                         If IsDBNull(DR.Item(i)) Then
                             LookupFromKey.Add(DT.Columns(i).Caption, Nothing)
@@ -479,11 +479,11 @@ Namespace Database
     Public Function SNSType(ByRef strError As String) As String
         Try
             ' A version_no of 3 and version_no_sub of 2 give "SNS3_2"; with no version_no_sub
-            ' column the result is "SNS3". A missing table or column gives "".
+            ' column the result is "SNS3". A missing table or column, or an empty table, gives "".
             If DoesTableExist("srs_ooak") = True Then
                 Dim lkp_snsversion As New LookupTable("srs_ooak", Me)
                 Dim fldsfromsnsversion = lkp_snsversion.Lookup()
-                If fldsfromsnsversion.ContainsKey("version_no") = True Then
+                If fldsfromsnsversion IsNot Nothing AndAlso fldsfromsnsversion.ContainsKey("version_no") = True Then
                     If fldsfromsnsversion.ContainsKey("version_no_sub") = True Then
                         Return "SNS" & fldsfromsnsversion.Item("version_no").ToString & "_" & fldsfromsnsversion.Item("version_no_sub").ToString
                     Else
