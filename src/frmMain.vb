@@ -179,7 +179,7 @@ Public Class frmMain
             ' is rewritten in place. Example: the header "T1" becomes "T1,T2" when the first node
             ' at depth 2 is visited.
             If lstTitle.Count < indent Then
-                'firstInt call
+                'first call
                 lstTitle.Add(colTitleString)
                 'add row 
                 If output Is Nothing OrElse output.Count = 0 Then
@@ -1290,32 +1290,32 @@ Public Class frmMain
         ' The page is built by string concatenation. The head holds the style for the two
         ' side-by-side panes, plus the highlight and removehighlight functions that note links
         ' call on mouse over and out.
-        Dim strDOCTYPE As String = "<!DOCTYPE html><html><head>"
-        strDOCTYPE &= "<style type='text/css'>"
-        strDOCTYPE &= "p {font-family: 'Verdana'; font-size: 11px; margin: 0px;} "
-        strDOCTYPE &= ".framecontent {position: absolute; top: 0; left: 50%; right: 0; bottom: 0; width: auto; max-width: 50%; height: auto; max-height: 100%; overflow: auto; border: 0px solid red; padding: 5px; margin: 0px;}"
-        strDOCTYPE &= ".maincontent {position: fixed; top: 0; left: 0; right: 50%; bottom: 0; width: auto; max-width: 50%; height: auto; max-height: 100%; overflow: auto; border: 0px solid red; padding: 5px; margin: 0px;}"
-        strDOCTYPE &= "table.main {border-collapse: collapse; width: 100%} "
-        strDOCTYPE &= "table.main {padding: 5px; margin: 0px; vertical-align: top; border: 1px solid darkgray;} "
-        strDOCTYPE &= "table.main th {padding: 5px; margin: 0px; vertical-align: top; border: 1px solid darkgray;} "
-        strDOCTYPE &= "table.main td, table#main tr {padding: 0px; margin: 0px; vertical-align: top; border: 1px solid darkgray;} "
-        strDOCTYPE &= "table.int {padding: 5px; margin: 0px; vertical-align: top; border: 0px solid blue;}"
-        strDOCTYPE &= "table.int td {padding: 5px; margin: 0px; vertical-align: top; border: 0px solid blue;}"
-        strDOCTYPE &= "table.int tr {padding: 5px; margin: 0px; vertical-align: top; border: 0px solid blue;}"
-        strDOCTYPE &= "</style>"
+        Dim strHTML As String = "<!DOCTYPE html><html><head>"
+        strHTML &= "<style type='text/css'>"
+        strHTML &= "p {font-family: 'Verdana'; font-size: 11px; margin: 0px;} "
+        strHTML &= ".framecontent {position: absolute; top: 0; left: 50%; right: 0; bottom: 0; width: auto; max-width: 50%; height: auto; max-height: 100%; overflow: auto; border: 0px solid red; padding: 5px; margin: 0px;}"
+        strHTML &= ".maincontent {position: fixed; top: 0; left: 0; right: 50%; bottom: 0; width: auto; max-width: 50%; height: auto; max-height: 100%; overflow: auto; border: 0px solid red; padding: 5px; margin: 0px;}"
+        strHTML &= "table.main {border-collapse: collapse; width: 100%} "
+        strHTML &= "table.main {padding: 5px; margin: 0px; vertical-align: top; border: 1px solid darkgray;} "
+        strHTML &= "table.main th {padding: 5px; margin: 0px; vertical-align: top; border: 1px solid darkgray;} "
+        strHTML &= "table.main td, table#main tr {padding: 0px; margin: 0px; vertical-align: top; border: 1px solid darkgray;} "
+        strHTML &= "table.int {padding: 5px; margin: 0px; vertical-align: top; border: 0px solid blue;}"
+        strHTML &= "table.int td {padding: 5px; margin: 0px; vertical-align: top; border: 0px solid blue;}"
+        strHTML &= "table.int tr {padding: 5px; margin: 0px; vertical-align: top; border: 0px solid blue;}"
+        strHTML &= "</style>"
 
-        strDOCTYPE &= "<script>"
-        strDOCTYPE &= "function highlight(id) "
-        strDOCTYPE &= "{document.getElementById(id).style.backgroundColor = '#FFFFAA';} "
-        strDOCTYPE &= "function removehighlight(id) "
-        strDOCTYPE &= "{document.getElementById(id).style.backgroundColor = 'white';} "
-        strDOCTYPE &= "</script>"
+        strHTML &= "<script>"
+        strHTML &= "function highlight(id) "
+        strHTML &= "{document.getElementById(id).style.backgroundColor = '#FFFFAA';} "
+        strHTML &= "function removehighlight(id) "
+        strHTML &= "{document.getElementById(id).style.backgroundColor = 'white';} "
+        strHTML &= "</script>"
 
-        strDOCTYPE &= "</head><body>"
+        strHTML &= "</head><body>"
         '--------------------------------------------------------------------------------------------------------------------------------------------------------
-        strDOCTYPE &= "<div class='maincontent'><div style='zoom: 1;'>"
-        strDOCTYPE &= "<table><tr><td width='32'><img src='http://www.vendor.example/images/logo_small.png' alt='ZendaDor'/></a></td><td><p>This report was generated using ZendaDor - Free Article 5 Browser</p><p>For more information on ZendaDor please visit our website at <a href='http://www.vendor.example'>http://www.vendor.example</a></td></tr></table>"
-        strDOCTYPE &= "<table class='main'>"
+        strHTML &= "<div class='maincontent'><div style='zoom: 1;'>"
+        strHTML &= "<table><tr><td width='32'><img src='http://www.vendor.example/images/logo_small.png' alt='ZendaDor'/></a></td><td><p>This report was generated using ZendaDor - Free Article 5 Browser</p><p>For more information on ZendaDor please visit our website at <a href='http://www.vendor.example'>http://www.vendor.example</a></td></tr></table>"
+        strHTML &= "<table class='main'>"
 
         ' Boundaries come from every start and stop in every region, so each table row is the span
         ' between two neighbouring boundaries. Example: Region 1 has 430–440, and Region 2 has
@@ -1347,15 +1347,15 @@ Public Class frmMain
         lstFrequencies.Sort()
         '-------------------------------------------------------------------------------------------------------------------------------------------------------
         'create output
-        Dim objRegionFreqSkip As New HashSet(Of Integer)
+        Dim objNoteIDs As New HashSet(Of Integer)
 
-        strDOCTYPE &= "<tr>"
+        strHTML &= "<tr>"
         'output header row
         For Each freqRegion As Integer In lstRegions
             ' Header cells take a fixed third of the width each.
-            strDOCTYPE &= "<th width='33%'><p>Region " & freqRegion.ToString & "</p></th>"
+            strHTML &= "<th width='33%'><p>Region " & freqRegion.ToString & "</p></th>"
         Next
-        strDOCTYPE &= "</tr>"
+        strHTML &= "</tr>"
 
         'create data grid with freqstart
         If lstRegions.Count > 0 AndAlso lstFrequencies.Count > 1 Then
@@ -1428,7 +1428,7 @@ Public Class frmMain
 
                             ' Every note shown in a cell is also collected here for the notes
                             ' pane. The HashSet keeps each note id once.
-                            If Not objRegionFreqSkip.Contains(noteid) Then objRegionFreqSkip.Add(noteid)
+                            If Not objNoteIDs.Contains(noteid) Then objNoteIDs.Add(noteid)
 
                         End If
 
@@ -1459,7 +1459,7 @@ Public Class frmMain
 
                         ' Every note id in DT3 goes to the notes pane, whether or not its row
                         ' matched this cell.
-                        If Not objRegionFreqSkip.Contains(noteid) Then objRegionFreqSkip.Add(noteid)
+                        If Not objNoteIDs.Contains(noteid) Then objNoteIDs.Add(noteid)
 
                     Next
 
@@ -1499,63 +1499,63 @@ Public Class frmMain
                 For y3 As Integer = 0 To lstFrequencies.Count - 2
 
                     'row span parent
-                    Dim strTempRowSpanParent As Integer? = CalculateRowSpan(objCellData, 0, y3)
-                    Dim strTempColSpanParent As Integer? = CalculateColSpan(objCellData, 0, y3)
+                    Dim intRowSpanParent As Integer? = CalculateRowSpan(objCellData, 0, y3)
+                    Dim intColSpanParent As Integer? = CalculateColSpan(objCellData, 0, y3)
 
 
                     ' A row is left out only when the first region's cell is empty and its colspan
                     ' reaches every region, which means the whole row is blank.
-                    If Not objCellData(0, y3).IsEmpty OrElse strTempColSpanParent.Value <> lstRegions.Count Then
-                        strDOCTYPE &= "<tr>"
+                    If Not objCellData(0, y3).IsEmpty OrElse intColSpanParent.Value <> lstRegions.Count Then
+                        strHTML &= "<tr>"
 
                         'parent col
-                        If strTempRowSpanParent.HasValue AndAlso strTempColSpanParent.HasValue Then
+                        If intRowSpanParent.HasValue AndAlso intColSpanParent.HasValue Then
                             ' A span of Nothing means a neighbour's rowspan or colspan covers this
                             ' cell, so no td is written for it. Services are sorted only now,
                             ' after the Equals comparisons above have run.
                             objCellData(0, y3).lstServices.Sort()
 
-                            strDOCTYPE &= "<td"
-                            If strTempRowSpanParent.Value > 1 Then strDOCTYPE &= " rowspan='" & strTempRowSpanParent.Value & "'"
-                            If strTempColSpanParent.Value > 1 Then strDOCTYPE &= " colspan='" & strTempColSpanParent.Value & "'"
-                            strDOCTYPE &= ">" & objCellData(0, y3).ToHTML
-                            strDOCTYPE &= "</td>"
+                            strHTML &= "<td"
+                            If intRowSpanParent.Value > 1 Then strHTML &= " rowspan='" & intRowSpanParent.Value & "'"
+                            If intColSpanParent.Value > 1 Then strHTML &= " colspan='" & intColSpanParent.Value & "'"
+                            strHTML &= ">" & objCellData(0, y3).ToHTML
+                            strHTML &= "</td>"
                         End If
 
                         'child 1 col
                         If lstRegions.Count > 1 Then
                             'row span child
-                            Dim strTempRowSpanChild As Integer? = CalculateRowSpan(objCellData, 1, y3)
-                            Dim strTempColSpanChild As Integer? = CalculateColSpan(objCellData, 1, y3)
+                            Dim intRowSpanChild1 As Integer? = CalculateRowSpan(objCellData, 1, y3)
+                            Dim intColSpanChild1 As Integer? = CalculateColSpan(objCellData, 1, y3)
 
-                            If strTempRowSpanChild.HasValue AndAlso strTempColSpanChild.HasValue Then
+                            If intRowSpanChild1.HasValue AndAlso intColSpanChild1.HasValue Then
                                 objCellData(1, y3).lstServices.Sort()
-                                strDOCTYPE &= "<td"
-                                If strTempRowSpanChild.Value > 1 Then strDOCTYPE &= " rowspan='" & strTempRowSpanChild.Value & "'"
-                                If strTempColSpanChild.Value > 1 Then strDOCTYPE &= " colspan='" & strTempColSpanChild.Value & "'"
-                                strDOCTYPE &= ">" & objCellData(1, y3).ToHTML
-                                strDOCTYPE &= "</td>"
+                                strHTML &= "<td"
+                                If intRowSpanChild1.Value > 1 Then strHTML &= " rowspan='" & intRowSpanChild1.Value & "'"
+                                If intColSpanChild1.Value > 1 Then strHTML &= " colspan='" & intColSpanChild1.Value & "'"
+                                strHTML &= ">" & objCellData(1, y3).ToHTML
+                                strHTML &= "</td>"
                             End If
                         End If
 
                         'child 2 col
                         If lstRegions.Count > 2 Then
                             'row span other
-                            Dim strTempRowSpanOffspring As Integer? = CalculateRowSpan(objCellData, 2, y3)
-                            Dim strTempColSpanOffspring As Integer? = CalculateColSpan(objCellData, 2, y3)
+                            Dim intRowSpanChild2 As Integer? = CalculateRowSpan(objCellData, 2, y3)
+                            Dim intColSpanChild2 As Integer? = CalculateColSpan(objCellData, 2, y3)
 
-                            If strTempRowSpanOffspring.HasValue AndAlso strTempColSpanOffspring.HasValue Then
+                            If intRowSpanChild2.HasValue AndAlso intColSpanChild2.HasValue Then
                                 objCellData(2, y3).lstServices.Sort()
-                                strDOCTYPE &= "<td"
+                                strHTML &= "<td"
                                 ' The last region column has no right neighbour, so it never gets
                                 ' a colspan attribute.
-                                If strTempRowSpanOffspring.Value > 1 Then strDOCTYPE &= " rowspan='" & strTempRowSpanOffspring.Value & "'"
-                                strDOCTYPE &= ">" & objCellData(2, y3).ToHTML
-                                strDOCTYPE &= "</td>"
+                                If intRowSpanChild2.Value > 1 Then strHTML &= " rowspan='" & intRowSpanChild2.Value & "'"
+                                strHTML &= ">" & objCellData(2, y3).ToHTML
+                                strHTML &= "</td>"
                             End If
                         End If
 
-                        strDOCTYPE &= "</tr>"
+                        strHTML &= "</tr>"
 
                     End If
                 Next
@@ -1563,23 +1563,23 @@ Public Class frmMain
             '-------------------------------------------------------------------------
 
 
-            strDOCTYPE &= "</table></div></div>"
+            strHTML &= "</table></div></div>"
             '--------------------------------------------------------------------------------------------------------------------------------------------------------
             'output notes
-            strDOCTYPE &= "<div class='framecontent'><div style='zoom: 1;'><table class='main'>"
-            strDOCTYPE &= "<tr><th><p>Notes</p></th></tr>"
+            strHTML &= "<div class='framecontent'><div style='zoom: 1;'><table class='main'>"
+            strHTML &= "<tr><th><p>Notes</p></th></tr>"
 
-            strDOCTYPE &= "<tr><td>"
+            strHTML &= "<tr><td>"
             'output notes table
-            strDOCTYPE &= "<table class='main'>"
+            strHTML &= "<table class='main'>"
 
-            If objRegionFreqSkip.Count = 0 Then
-                strDOCTYPE &= "<table class='int'>"
-                strDOCTYPE &= "<tr><td><p><b>(none)</b></p></td></tr>"
-                strDOCTYPE &= "</table>"
+            If objNoteIDs.Count = 0 Then
+                strHTML &= "<table class='int'>"
+                strHTML &= "<tr><td><p><b>(none)</b></p></td></tr>"
+                strHTML &= "</table>"
             Else
                 Dim lstNotes As New List(Of CellData.NoteData)
-                For Each objNoteID As Integer In objRegionFreqSkip
+                For Each objNoteID As Integer In objNoteIDs
                     ' Note names are fetched so the pane can be sorted in note order by
                     ' NoteData.CompareTo.
                     lstNotes.Add(New CellData.NoteData(objNoteID, objNotes.LookupFromKey(Of Integer)("noteID", objNoteID).Item("notename").ToString))
@@ -1593,20 +1593,20 @@ Public Class frmMain
                     ' The table id and the anchor name must match NoteData.HTMLID and the href
                     ' written by NoteData.ToHTML. Otherwise the hover highlight and the in-page
                     ' links cannot find this note.
-                    strDOCTYPE &= "<table class='int' id='" & objNote.HTMLID & "'>"
-                    strDOCTYPE &= "<tr><td><p><b><a name='" & objNote.noteName & "'>" & objNote.noteName & "</a></b></p></td></tr>"
-                    strDOCTYPE &= "<tr><td><p>" & strNoteText & "</p></td></tr>"
-                    strDOCTYPE &= "</table>"
+                    strHTML &= "<table class='int' id='" & objNote.HTMLID & "'>"
+                    strHTML &= "<tr><td><p><b><a name='" & objNote.noteName & "'>" & objNote.noteName & "</a></b></p></td></tr>"
+                    strHTML &= "<tr><td><p>" & strNoteText & "</p></td></tr>"
+                    strHTML &= "</table>"
                 Next
 
             End If
 
-            strDOCTYPE &= "</table>"
-            strDOCTYPE &= "</div></div>"
+            strHTML &= "</table>"
+            strHTML &= "</div></div>"
             '--------------------------------------------------------------------------------------------------------------------------------------------------------
-            strDOCTYPE &= "</body></html>"
+            strHTML &= "</body></html>"
 
-            Return strDOCTYPE
+            Return strHTML
         Else
             ' An empty string means there is nothing to render: either no region or fewer than two
             ' boundaries. Callers show a no-output message for it.
@@ -2093,15 +2093,15 @@ Public Class frmMain
                 ' The key must start with "SEARCH" for the completion and progress handlers to
                 ' treat the thread as a search. The GUID keeps keys unique, because the status bar
                 ' controls for each thread are found by key.
-                Dim objtInfo As Threading.ThreadInfo = threadManager.AddThread(
+                Dim tInfo As Threading.ThreadInfo = threadManager.AddThread(
                         New RunSearchStructure(DirectCast(treeSearch.SelectedNode.Tag, SearchItem), treeOutput.SelectedNode),
                         AddressOf RunSearch,
                         "SEARCH|" & Guid.NewGuid.ToString
                     )
 
                 ' Allows this search thread to be cancelled by force.
-                objtInfo.allowforceCancel = True
-                objtInfo.Start()
+                tInfo.allowforceCancel = True
+                tInfo.Start()
             End If
         End If
     End Sub
@@ -2146,11 +2146,11 @@ Public Class frmMain
                     'copy selected node to clipboard
 
                     If treeOutput.SelectedNode IsNot Nothing AndAlso TypeOf treeOutput.SelectedNode.Tag Is SearchResult Then
-                        Dim strOutput As New List(Of String)
-                        RecCopyBranch(treeOutput.SelectedNode, strOutput, True, vbTab)
+                        Dim lstOutput As New List(Of String)
+                        RecCopyBranch(treeOutput.SelectedNode, lstOutput, True, vbTab)
 
                         'copy to clipboard
-                        Clipboard.SetText(String.Join(vbCrLf, strOutput.ToArray), TextDataFormat.UnicodeText)
+                        Clipboard.SetText(String.Join(vbCrLf, lstOutput.ToArray), TextDataFormat.UnicodeText)
                     End If
 
                 Case toolClear.Name
