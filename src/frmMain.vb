@@ -473,7 +473,6 @@ Public Class frmMain
 
                 Dim objResults As List(Of TreeNode) = ConvertDataTableToOutputItems(objDT, obj.Data)
 
-                Dim objSearchResult As SearchResult = DirectCast(objNode.Tag, SearchResult)
                 '--------------------------------------------------------------------------------------------------------------------------------------
                 If tInfo Is Nothing Then
                     Return objResults
@@ -893,7 +892,7 @@ Public Class frmMain
             For Each objFreq As Frequency In objFreqs.Data
                 ' The merged range is written in MHz at the position it was taken from.
                 Dim objOutputItemClone As OutputItem = DirectCast(objOutputItemUnique.Clone, OutputItem)
-                Dim objSQLRange As New Search.SQLRange(Convert.ToDouble(objFreq(Frequency.enumType.MHz)), Convert.ToDouble(objFreq.Maximum(Frequency.enumType.MHz)), Search.typExpression.typNumeric)
+                Dim objSQLRange As New Search.SQLRange(objFreq(Frequency.enumType.MHz), objFreq.Maximum(Frequency.enumType.MHz), Search.typExpression.typNumeric)
                 objOutputItemClone.Data.Insert(colIndex, objSQLRange)
                 result.Add(objOutputItemClone)
             Next
@@ -1011,10 +1010,7 @@ Public Class frmMain
         Dim noteDT As New DataTable
         Dim noteServicesDT As New DataTable
 
-        Dim intCount As Integer = 0
-
         For Each objFreq As Frequency In objFreqs.Data
-            intCount += 1
             'get alloc table
             Dim objTempAllocDT As DataTable = Database.AccessDatabase.PerformQuery(ConstructSearchStep1(objFreq, objCriteria).ToSQL(SCHEMA), objDS.Data.ToArray)
 
@@ -1076,14 +1072,14 @@ Public Class frmMain
         Dim objMinCriteria As New Search.SQLCriteria
         objMinCriteria.ExpressionA = New Search.SQLExpression("Frequency Maximum (MHz)", "[freq].[freq_max]", Search.typExpression.typNumeric) 'was freq_min
         objMinCriteria.typOperator = Search.SQLCriteria.typCompOperator.greaterthan
-        Dim objFreqMin As New Search.SQLValue(Convert.ToDouble(freq(Frequency.enumType.MHz)), Search.typExpression.typNumeric)
+        Dim objFreqMin As New Search.SQLValue(freq(Frequency.enumType.MHz), Search.typExpression.typNumeric)
         objMinCriteria.ExpressionB = objFreqMin
         '----------------------------------------------------------------------------------------
         'add freq max criteria
         Dim objMaxCriteria As New Search.SQLCriteria
         objMaxCriteria.ExpressionA = New Search.SQLExpression("Frequency Minimum (MHz)", "[freq].[freq_min]", Search.typExpression.typNumeric) 'was freq_max
         objMaxCriteria.typOperator = Search.SQLCriteria.typCompOperator.lessthan
-        Dim objFreqMax As New Search.SQLValue(Convert.ToDouble(freq.Maximum(Frequency.enumType.MHz)), Search.typExpression.typNumeric)
+        Dim objFreqMax As New Search.SQLValue(freq.Maximum(Frequency.enumType.MHz), Search.typExpression.typNumeric)
         objMaxCriteria.ExpressionB = objFreqMax
         '----------------------------------------------------------------------------------------
         'combine
@@ -1768,8 +1764,7 @@ Public Class frmMain
             Public Function ToHTML() As String
                 ' The href points at the anchor named after the note in the notes pane. The hover
                 ' handlers highlight the pane table whose id is HTMLID.
-                Dim strHTML As String = "<a href='#" & noteName & "' onmouseover=""highlight('" & HTMLID() & "');"" onmouseout=""removehighlight('" & HTMLID() & "');"">" & noteName & "</a>"
-                Return strHTML
+                Return "<a href='#" & noteName & "' onmouseover=""highlight('" & HTMLID() & "');"" onmouseout=""removehighlight('" & HTMLID() & "');"">" & noteName & "</a>"
             End Function
 
             ''' <summary>
@@ -1816,9 +1811,8 @@ Public Class frmMain
             ''' </summary>
             Public Shared Function NoteLetter(ByVal strNoteName As String) As String
                 Dim strNote As String = ""
-                Dim intLength As Integer = strNoteName.Length - 1
 
-                For n1 As Integer = intLength To 1 Step -1
+                For n1 As Integer = strNoteName.Length - 1 To 1 Step -1
                     Dim strLetter As String = strNoteName.Substring(n1, 1)
                     Dim intValue As Integer
                     If Integer.TryParse(strLetter, intValue) Then
@@ -2409,11 +2403,11 @@ Public Class frmMain
         For Each control As ToolStripItem In status.Items
 
             'retrieve progressbar if present
-            If TypeOf control Is ToolStripProgressBar AndAlso DirectCast(control, ToolStripProgressBar).Tag.ToString = threadKey Then statusProgress = DirectCast(control, ToolStripProgressBar)
+            If TypeOf control Is ToolStripProgressBar AndAlso control.Tag.ToString = threadKey Then statusProgress = DirectCast(control, ToolStripProgressBar)
 
             'retrieve progress label if present
             If TypeOf control Is ToolStripLabel Then
-                Dim objTag As Object = DirectCast(control, ToolStripLabel).Tag
+                Dim objTag As Object = control.Tag
                 ' Only labels with a string Tag are matched, so the form's own status label, which
                 ' has no Tag, is never picked up.
                 If TypeOf objTag Is String AndAlso DirectCast(objTag, String) = threadKey Then statusProgressLabel = DirectCast(control, ToolStripLabel)
