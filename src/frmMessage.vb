@@ -165,17 +165,17 @@ Public Class frmMessage
 
 
     Private Sub UpdateControlSize()
-        Dim W1 = btn1.Width + btn2.Width + btn3.Width
-        Dim A = 5
-        Dim W2 = W1 + A * btn1.Location.X
-        Dim W3 = 500
-        Dim W As Single
+        Dim intButtonsWidth = btn1.Width + btn2.Width + btn3.Width
+        Dim intMargins = 5
+        Dim intMinWidth = intButtonsWidth + intMargins * btn1.Location.X
+        Dim intMaxWidth = 500
+        Dim sngTextWidth As Single
         Using g As Graphics = lbl.CreateGraphics
-            W = g.MeasureString(lbl.Text, lbl.Font).Width
+            sngTextWidth = g.MeasureString(lbl.Text, lbl.Font).Width
         End Using
-        ' Width is clamped to at most 500 pixels. At designer sizes W2 is 3*150 + 5*495 = 2925, so
-        ' the cap of 500 applies there.
-        Me.Width = Math.Min(Math.Max(W2, W), W3)
+        ' Width is clamped to at most 500 pixels. At designer sizes intMinWidth is 3*150 + 5*495 =
+        ' 2925, so the cap of 500 applies there.
+        Me.Width = Math.Min(Math.Max(intMinWidth, sngTextWidth), intMaxWidth)
         ' This runs after the width is set because Panel2's width follows the form; its Size holds
         ' that width before the dialog is shown, where Mono's Width is still 0. A MaximumSize
         ' height of 0 leaves height unlimited, so the AutoSize label wraps to this width and grows
@@ -188,11 +188,11 @@ Public Class frmMessage
         If CheckText = "" Then
             ' The client height is at least 125. Adding the difference to Height keeps the title
             ' bar and borders and sizes only the client area.
-            Dim H4 = Math.Max(125, splitMain.Location.Y + 2 * lbl.Location.Y + lbl.Height + pnlBottom.Height)
-            Me.Height += H4 - Me.ClientSize.Height
+            Dim intClientHeight = Math.Max(125, splitMain.Location.Y + 2 * lbl.Location.Y + lbl.Height + pnlBottom.Height)
+            Me.Height += intClientHeight - Me.ClientSize.Height
         Else
-            Dim H4 = Math.Max(125, splitMain.Location.Y + 2 * lbl.Location.Y + lbl.Height + pnlCheck.Height + pnlBottom.Height)
-            Me.Height += H4 - Me.ClientSize.Height
+            Dim intClientHeight = Math.Max(125, splitMain.Location.Y + 2 * lbl.Location.Y + lbl.Height + pnlCheck.Height + pnlBottom.Height)
+            Me.Height += intClientHeight - Me.ClientSize.Height
         End If
     End Sub
 
