@@ -11,10 +11,9 @@ Public Class Threading
 
     'public functions
 
-    Public Function AddThread(ByVal input As Object, ByVal threadID As System.Threading.ParameterizedThreadStart, Optional ByVal key As String = Nothing) As ThreadInfo
+    Public Function AddThread(ByVal input As Object, ByVal threadStart As System.Threading.ParameterizedThreadStart, Optional ByVal key As String = Nothing) As ThreadInfo
         If key Is Nothing Then
-            Dim newGuid As Guid = Guid.NewGuid()
-            key = newGuid.ToString
+            key = Guid.NewGuid.ToString
         End If
 
         For Each t In Threads
@@ -23,7 +22,7 @@ Public Class Threading
             End If
         Next
 
-        Dim tInfo As New ThreadInfo(key, input, threadID)
+        Dim tInfo As New ThreadInfo(key, input, threadStart)
         Threads.Add(tInfo)
 
         Return tInfo
@@ -128,13 +127,13 @@ Public Class Threading
         Public allowforceCancel As Boolean
         Public input As Object
 
-        Public Sub New(ByVal threadKey As String, ByVal data As Object, ByVal threadID As System.Threading.ParameterizedThreadStart)
+        Public Sub New(ByVal threadKey As String, ByVal data As Object, ByVal threadStart As System.Threading.ParameterizedThreadStart)
             Key = threadKey
             cancel = False
             startTime = Now
             allowforceCancel = False
             input = data
-            Thread = New System.Threading.Thread(threadID)
+            Thread = New System.Threading.Thread(threadStart)
         End Sub
 
         Public Sub Start()
@@ -193,8 +192,8 @@ Public Class Threading
         Property data As Object
         Property Message As String
 
-        Public Sub New(ByVal _therad As ThreadInfo, ByVal strMessage As String, ByVal obj As Object)
-            thread = _therad
+        Public Sub New(ByVal _thread As ThreadInfo, ByVal strMessage As String, ByVal obj As Object)
+            thread = _thread
             Message = strMessage
             data = obj
         End Sub
