@@ -8,20 +8,20 @@ Imports System.Runtime.Serialization.Formatters.Binary
 ''' </summary>
 Public Module Main
 
-    Private ReadOnly PATH_PROGRAM As String = Path.Combine(Path.GetDirectoryName(GetType(Main).Assembly.Location), "Data")
+    Private ReadOnly PATH_DATA As String = Path.Combine(Path.GetDirectoryName(GetType(Main).Assembly.Location), "Data")
 
     Public ReadOnly PATH_USERDATA As New DirectoryInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ZendaDor", "Article 5 Browser"))
 
-    Public ReadOnly PATH_DATABASE_12 As New FileInfo(Path.Combine(PATH_PROGRAM, "WRC12.mdb"))
-    Public ReadOnly PATH_DATABASE_15 As New FileInfo(Path.Combine(PATH_PROGRAM, "WRC15.mdb"))
-    Public ReadOnly PATH_DATABASE_19 As New FileInfo(Path.Combine(PATH_PROGRAM, "WRC19.mdb"))
-    Public ReadOnly PATH_DATABASE_23 As New FileInfo(Path.Combine(PATH_PROGRAM, "WRC23.mdb"))
+    Public ReadOnly PATH_DATABASE_12 As New FileInfo(Path.Combine(PATH_DATA, "WRC12.mdb"))
+    Public ReadOnly PATH_DATABASE_15 As New FileInfo(Path.Combine(PATH_DATA, "WRC15.mdb"))
+    Public ReadOnly PATH_DATABASE_19 As New FileInfo(Path.Combine(PATH_DATA, "WRC19.mdb"))
+    Public ReadOnly PATH_DATABASE_23 As New FileInfo(Path.Combine(PATH_DATA, "WRC23.mdb"))
 
     ''' <summary>
     ''' The shipped definitions that Startup turns into PATH_SCHEMA and PATH_SEARCHTREE.
     ''' </summary>
-    Public ReadOnly PATH_SCHEMA_DEFINITION As New FileInfo(Path.Combine(PATH_PROGRAM, "Schema.txt"))
-    Public ReadOnly PATH_SEARCHTREE_DEFINITION As New FileInfo(Path.Combine(PATH_PROGRAM, "SearchTree.txt"))
+    Public ReadOnly PATH_SCHEMA_DEFINITION As New FileInfo(Path.Combine(PATH_DATA, "Schema.txt"))
+    Public ReadOnly PATH_SEARCHTREE_DEFINITION As New FileInfo(Path.Combine(PATH_DATA, "SearchTree.txt"))
 
     Public ReadOnly PATH_SCHEMA As New FileInfo(Path.Combine(PATH_USERDATA.FullName, "schema.bin"))
     Public ReadOnly PATH_SEARCHTREE As New FileInfo(Path.Combine(PATH_USERDATA.FullName, "searchtree.bin"))

@@ -93,10 +93,10 @@ Public Class ctrlTreeViewExtended
         Dim node As TreeNode = DirectCast(e.Data.GetData(GetType(TreeNode)), TreeNode)
         If node Is Nothing OrElse (node.TreeView IsNot Me AndAlso Not DragAcrossTreeview) Then Exit Sub
 
-        Dim objNode As TreeNode = GetNodeAt(PointToClient(New Point(e.X, e.Y)))
-        While objNode IsNot Nothing
-            If objNode Is node Then Exit Sub
-            objNode = objNode.Parent
+        Dim target As TreeNode = GetNodeAt(PointToClient(New Point(e.X, e.Y)))
+        While target IsNot Nothing
+            If target Is node Then Exit Sub
+            target = target.Parent
         End While
 
         e.Effect = DragDropEffects.Move

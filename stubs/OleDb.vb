@@ -99,10 +99,10 @@ Namespace Global.System.Data.OleDb
             End Try
         End Function
 
-        Private Function Query(ByVal strSQL As String, ByVal objTable As Object) As DataTable
+        Private Function Query(ByVal strSQL As String, ByVal objTableName As Object) As DataTable
             Query = New DataTable
             Using objCommand As New SqliteCommand(strSQL, objConnection)
-                objCommand.Parameters.AddWithValue("@table", objTable)
+                objCommand.Parameters.AddWithValue("@table", objTableName)
                 Using objAdapter As New SqliteDataAdapter(objCommand)
                     objAdapter.Fill(Query)
                 End Using
@@ -152,18 +152,18 @@ Namespace Global.System.Data.OleDb
         Private Shared Function ToSQLite(ByVal strSQL As String) As String
             Dim objTop As Match = Regex.Match(strSQL, "^\s*SELECT\s+TOP\s+(\d+)\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If objTop.Success Then strSQL = "SELECT " & objTop.Groups(2).Value & " LIMIT " & objTop.Groups(1).Value
-            Dim strReturn As New System.Text.StringBuilder
+            Dim sbSQL As New System.Text.StringBuilder
             Dim blnInString As Boolean = False
             For Each chrX As Char In strSQL
                 ' A doubled quote inside a string turns this off and on again, so it stays inside.
                 If chrX = "'"c Then blnInString = Not blnInString
                 If chrX = "&"c AndAlso Not blnInString Then
-                    strReturn.Append("||")
+                    sbSQL.Append("||")
                 Else
-                    strReturn.Append(chrX)
+                    sbSQL.Append(chrX)
                 End If
             Next
-            Return strReturn.ToString
+            Return sbSQL.ToString
         End Function
     End Class
 
