@@ -3,7 +3,7 @@ Imports Article_5_Browser.Database
 Imports Field = Article_5_Browser.Database.AccessDatabase.Field
 
 ''' <summary>
-''' Job 16: the database calls on the stand-in files. Tests that write use a temp copy of WRC23.
+''' The database calls on the stand-in files. Tests that write use a temp copy of WRC23.
 ''' </summary>
 <TestFixture>
 Public Class DatabaseTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The jobs of the main window, each through a real frmMain on the stand-in databases.
+''' What the main window does, each through a real frmMain on the stand-in databases.
 ''' </summary>
 <TestFixture>
 Public Class MainWindowTests

@@ -4,7 +4,7 @@ Imports typ = Article_5_Browser.SQL.Search.typExpression
 Imports typOp = Article_5_Browser.SQL.Search.SQLCriteria.typCompOperator
 
 ''' <summary>
-''' The rules the jobs rest on, outside the window: search SQL (run on WRC23), frequencies, settings, search-tree file, message dialog.
+''' The rules the main window rests on, tested outside it: search SQL (run on WRC23), frequencies, settings, search-tree file, message dialog.
 ''' </summary>
 <TestFixture>
 Public Class RuleTests
